@@ -5,8 +5,9 @@ Imports System.IO
 Imports System.Text
 
 ''' <summary>
-''' This form only hosts the work. It is a small disabled shell with no taskbar entry. The screen
-''' the user sees is gFrm顧客範囲, shown modally from Shown.
+''' This form only hosts the work. It is a small shell with no taskbar entry, left enabled because
+''' Mono ignores Close on a disabled form. The screen the user sees is gFrm顧客範囲, shown modally
+''' from Shown, which disables this form meanwhile.
 ''' </summary>
 Public Class mFrmMT1054
     Private mblnDBOpen As Boolean
@@ -291,6 +292,8 @@ Public Class mFrmMT1054
         'コマンドの取得
         mstrCommand = Command()
         subXml_画面定義_Read()
+        ' An unreadable definition file closes this form, and FormClosed has dropped the objects.
+        If Me.IsDisposed Then Exit Sub
         gobjSystm.subシステム_Clear_All()            '('2011/7/27)
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
         gobjSystm.fncシステム_get()                  '期首・締日取得('2011/7/27)
@@ -303,6 +306,8 @@ Public Class mFrmMT1054
 
     Private Sub FrmMT1054_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim intI As Integer
+        ' Mono raises Shown even for a form closed in Load.
+        If Me.IsDisposed Then Exit Sub
 
         With gFrm顧客範囲
             '顧客範囲画面からのイベント通知を受けるメソッドを登録
@@ -1131,8 +1136,9 @@ Public Class mFrmMT1054
                     ' The staff code may have been changed on the range form. It is copied back so
                     ' FormClosed saves it.
                     glngIni担当者 = .glngIni担当者
+                    ' Shown closes this form once ShowDialog returns; closing it here, while the
+                    ' range form is still modal, leaves Mono's message loop running.
                     .Close()
-                    Me.Close()
 
                 Case C_F印刷
                     'コマンドライン処理
