@@ -19,6 +19,9 @@ Public Module TestHost
     Public gMessages As New List(Of String)
     ''' <summary>What to answer the next file dialog: a path to save to, or Nothing to cancel.</summary>
     Public gFileAnswers As New Queue(Of String)
+    ''' <summary>Answers for the program's own modal forms: each is tried on every open form and
+    ''' is dropped once it returns True (it has answered and closed that form).</summary>
+    Public gFormAnswers As New List(Of Func(Of Form, Boolean))
 
     ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff.</summary>
     Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True)
@@ -62,6 +65,7 @@ Public Module TestHost
     Public Sub RunProgram(ByVal act As Action(Of Frm顧客範囲), Optional ByVal onLoad As Action = Nothing)
         Dim objError As Exception = Nothing
         gMessages.Clear()
+        gFormAnswers.Clear()
         Dim thrUI As New Thread(
             Sub()
                 Try
@@ -126,6 +130,10 @@ Public Module TestHost
                         CType(fldFD("fileNameComboBox"), ComboBox).Text = strAnswer
                         CType(fldFD("openSaveButton"), Button).PerformClick()
                     End If
+                Case Else
+                    For Each fncAnswer In gFormAnswers.ToList
+                        If frm.Visible AndAlso fncAnswer(frm) Then gFormAnswers.Remove(fncAnswer)
+                    Next
             End Select
         Next
     End Sub
