@@ -444,6 +444,7 @@ Public Class mFrmMT1054
             .gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True
             .gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True
             .gudtラジオボックス項目Data(C_ラジオ3).mblnchkNm1_Chk = True
+            subCommand_処理()
 
             '画面が表示される
             .ShowDialog()
