@@ -19,6 +19,8 @@ Public Module TestHost
     Public gMessages As New List(Of String)
     ''' <summary>What to answer the next file dialog: a path to save to, or Nothing to cancel.</summary>
     Public gFileAnswers As New Queue(Of String)
+    ''' <summary>What to answer the next input box (InputBox): the text, or Nothing to cancel.</summary>
+    Public gInputAnswers As New Queue(Of String)
 
     ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff.</summary>
     Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True)
@@ -109,13 +111,19 @@ Public Module TestHost
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Answers an open message box (OK) or file dialog (gFileAnswers).</summary>
+    ''' <summary>
+    ''' Answers an open message box (OK), input box (gInputAnswers) or file dialog (gFileAnswers).
+    ''' </summary>
     Private Sub subDialog_Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             Select Case frm.GetType.Name
                 Case "MessageBoxForm"
                     gMessages.Add(CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
                     frm.DialogResult = DialogResult.OK
+                Case "Form"
+                    Dim strText As String = If(gInputAnswers.Count > 0, gInputAnswers.Dequeue, Nothing)
+                    If strText IsNot Nothing Then frm.Controls.OfType(Of TextBox).First.Text = strText
+                    frm.DialogResult = If(strText Is Nothing, DialogResult.Cancel, DialogResult.OK)
                 Case "DialogForm"
                     Dim dlg As Object = frm.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(frm)
                     Dim strAnswer As String = If(gFileAnswers.Count > 0, gFileAnswers.Dequeue, Nothing)
