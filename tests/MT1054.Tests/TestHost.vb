@@ -13,7 +13,6 @@ Public Module TestHost
     Public ReadOnly gstr画面定義 As String = gstrAppDir & "/INI/MT1054_お誕生日リスト.xml"
     Public ReadOnly gstr共通設定 As String = gstrAppDir & "/INI/共通設定.xml"
     Public ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
-    Private mbyt共通設定 As Byte()
 
     ''' <summary>Texts of the message boxes shown in the last run, in order.</summary>
     Public gMessages As New List(Of String)
@@ -22,6 +21,8 @@ Public Module TestHost
     ''' <summary>Answers for the program's own modal forms: each is tried on every open form and
     ''' is dropped once it returns True (it has answered and closed that form).</summary>
     Public gFormAnswers As New List(Of Func(Of Form, Boolean))
+    ''' <summary>What to answer the next input box (InputBox): the text, or Nothing to cancel.</summary>
+    Public gInputAnswers As New Queue(Of String)
 
     ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff.</summary>
     Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True)
@@ -38,8 +39,7 @@ Public Module TestHost
 
     ''' <summary>The shipped common settings back, and no screen-definition file.</summary>
     Public Sub subINI_Reset()
-        If mbyt共通設定 Is Nothing Then mbyt共通設定 = File.ReadAllBytes(gstr共通設定)
-        File.WriteAllBytes(gstr共通設定, mbyt共通設定)
+        File.Copy(gstrAppDir & "/共通設定.orig.xml", gstr共通設定, True)
         File.Delete(gstr画面定義)
     End Sub
 
@@ -113,13 +113,19 @@ Public Module TestHost
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Answers an open message box (OK) or file dialog (gFileAnswers).</summary>
+    ''' <summary>
+    ''' Answers an open message box (OK), input box (gInputAnswers) or file dialog (gFileAnswers).
+    ''' </summary>
     Private Sub subDialog_Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             Select Case frm.GetType.Name
                 Case "MessageBoxForm"
                     gMessages.Add(CStr(frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
                     frm.DialogResult = DialogResult.OK
+                Case "Form"
+                    Dim strText As String = If(gInputAnswers.Count > 0, gInputAnswers.Dequeue, Nothing)
+                    If strText IsNot Nothing Then frm.Controls.OfType(Of TextBox).First.Text = strText
+                    frm.DialogResult = If(strText Is Nothing, DialogResult.Cancel, DialogResult.OK)
                 Case "DialogForm"
                     Dim dlg As Object = frm.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(frm)
                     Dim strAnswer As String = If(gFileAnswers.Count > 0, gFileAnswers.Dequeue, Nothing)
