@@ -992,11 +992,11 @@ Public Class mFrmMT1054
 
             strWork = ""
 
-            strWork = strWork & dtbKyaku("KYAKU_CD").ToString & ","
-            strWork = strWork & dtbKyaku("KYAKU_NM").ToString & ","
-            strWork = strWork & dtbKyaku("ADDR").ToString & ","
+            strWork = strWork & dtbKyaku("KYAKU").ToString & ","
+            strWork = strWork & dtbKyaku("NM").ToString & ","
+            strWork = strWork & CStr(dtbKyaku("ADDR1")).Trim & CStr(dtbKyaku("ADDR2")).Trim & CStr(dtbKyaku("ADDR3")).Trim & ","
             strWork = strWork & dtbKyaku("TEL").ToString & ","
-            strWork = strWork & dtbKyaku("K_TENPO").ToString & ","
+            strWork = strWork & dtbKyaku("TENPO").ToString & ","
 
             strWork = strWork & dtbKyaku("CHIKU_NM").ToString & ","
             strWork = strWork & dtbKyaku("KINGAKU").ToString & ","
