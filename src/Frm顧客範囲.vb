@@ -62,6 +62,9 @@ Public Class Frm顧客範囲
 
     Public Sub New()
         gcntFP = CntFP
+        For Each rbn As RadioButton In {rbn1_1, rbn1_2, rbn1_3, rbn1_4, rbn1_5}     'test wiring (issue 3 replaces this form)
+            AddHandler rbn.CheckedChanged, Sub() RaiseEvent Frm顧客範囲_Rbn1Chg(1)
+        Next
     End Sub
 
     Public Sub subFkey_Function()
