@@ -27,4 +27,9 @@ Public Class Frm集計合計
 
     Public Sub subPara_new()
     End Sub
+
+    ' Until issue 4: nothing is summed; the form closes as soon as it is shown (each time).
+    Private Sub Frm集計合計_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If Visible Then BeginInvoke(New MethodInvoker(AddressOf Close))
+    End Sub
 End Class
