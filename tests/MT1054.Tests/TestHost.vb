@@ -19,14 +19,17 @@ Public Module TestHost
     Public gMessages As New List(Of String)
     ''' <summary>What to answer the next file dialog: a path to save to, or Nothing to cancel.</summary>
     Public gFileAnswers As New Queue(Of String)
+    ''' <summary>What to do with another form of the program (by type name) once it is shown, before it is closed.</summary>
+    Public gFormAnswers As New Dictionary(Of String, Action(Of Form))
 
-    ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff.</summary>
-    Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True)
+    ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff, then strMore.</summary>
+    Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True, Optional ByVal strMore As String = "")
         Dim objCommDB As New clsCommDB With {.mstrPATH = gstrAppDir}
         Assert.True(objCommDB.pfc共通開始())
         Assert.True(objCommDB.pfcDBOpen())
         Dim strSQL As String = File.ReadAllText(gstrAppDir & "/MT1054.sql")
         If blnTestData Then strSQL &= File.ReadAllText(gstrAppDir & "/data.sql")
+        strSQL &= strMore
         Using cmd As New OracleCommand(strSQL, objCommDB.mcnnMate)
             cmd.ExecuteNonQuery()
         End Using
@@ -90,7 +93,9 @@ Public Module TestHost
             End Sub)
         thrUI.SetApartmentState(ApartmentState.STA)
         thrUI.Start()
-        Assert.True(thrUI.Join(120000), "the program did not end")
+        Dim blnEnded As Boolean = thrUI.Join(120000)
+        gFormAnswers.Clear()
+        Assert.True(blnEnded, "the program did not end")
         If objError IsNot Nothing Then Throw New Exception("in the program: " & objError.Message, objError)
     End Sub
 
@@ -109,7 +114,7 @@ Public Module TestHost
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Answers an open message box (OK) or file dialog (gFileAnswers).</summary>
+    ''' <summary>Answers an open message box (OK), file dialog (gFileAnswers) or other form (gFormAnswers).</summary>
     Private Sub subDialog_Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             Select Case frm.GetType.Name
@@ -125,6 +130,12 @@ Public Module TestHost
                     Else
                         CType(fldFD("fileNameComboBox"), ComboBox).Text = strAnswer
                         CType(fldFD("openSaveButton"), Button).PerformClick()
+                    End If
+                Case Else
+                    Dim act As Action(Of Form) = Nothing
+                    If frm.Visible AndAlso gFormAnswers.TryGetValue(frm.GetType.Name, act) Then
+                        act(frm)
+                        frm.Close()
                     End If
             End Select
         Next
