@@ -5,21 +5,18 @@ Public Class DmSettingsTests
         subINI_Reset()
     End Sub
 
-    Private Shared Function fncAnswer設定(ByVal strPrinter As String, ByVal result As DialogResult) As Func(Of Form, Boolean)
-        Return Function(frm)
-                   Dim frm設定 = TryCast(frm, FrmMT1054_設定)
-                   If frm設定 Is Nothing Then Return False
-                   frm設定.cmbプリンター.Text = strPrinter
-                   CType(If(result = DialogResult.OK, frm設定.AcceptButton, frm設定.CancelButton), Button).PerformClick()
-                   Return True
-               End Function
-    End Function
+    Private Shared Sub subAnswer設定(ByVal strPrinter As String, ByVal blnOK As Boolean)
+        gFormAnswers("FrmMT1054_設定") = Sub(frm)
+                                            CType(frm, FrmMT1054_設定).cmbプリンター.Text = strPrinter
+                                            CType(If(blnOK, frm.AcceptButton, frm.CancelButton), Button).PerformClick()
+                                        End Sub
+    End Sub
 
     <Fact>
     Public Sub Settings_OK_SavesPrinterAndShowsItInHeader_Cancel_ChangesNothing()
         Dim strHeader As String = Nothing
         RunProgram(Sub(frm)
-                       gFormAnswers.Add(fncAnswer設定("PRN-A", DialogResult.OK))
+                       subAnswer設定("PRN-A", True)
                        subPress(frm, 17)
                        strHeader = frm.CntHP.mcntHP_NAME(11)
                    End Sub)
@@ -30,7 +27,7 @@ Public Class DmSettingsTests
 
         RunProgram(Sub(frm)
                        strHeader = frm.CntHP.mcntHP_NAME(11)
-                       gFormAnswers.Add(fncAnswer設定("PRN-B", DialogResult.Cancel))
+                       subAnswer設定("PRN-B", False)
                        subPress(frm, 17)
                    End Sub)
         Assert.Equal("PRN-A", strHeader)

@@ -39,7 +39,6 @@ Public Class StartTests
 
         RunProgram(Sub(frm) blnShown = True)
 
-        Console.WriteLine("MSGS=" & String.Join("|", gMessages))
         Assert.False(blnShown)
         Assert.Contains("画面定義ファイルが読めません。", gMessages)
     End Sub

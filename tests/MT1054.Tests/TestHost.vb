@@ -18,19 +18,19 @@ Public Module TestHost
     Public gMessages As New List(Of String)
     ''' <summary>What to answer the next file dialog: a path to save to, or Nothing to cancel.</summary>
     Public gFileAnswers As New Queue(Of String)
-    ''' <summary>Answers for the program's own modal forms: each is tried on every open form and
-    ''' is dropped once it returns True (it has answered and closed that form).</summary>
-    Public gFormAnswers As New List(Of Func(Of Form, Boolean))
+    ''' <summary>What to do with another form of the program (by type name) once it is shown, before it is closed.</summary>
+    Public gFormAnswers As New Dictionary(Of String, Action(Of Form))
     ''' <summary>What to answer the next input box (InputBox): the text, or Nothing to cancel.</summary>
     Public gInputAnswers As New Queue(Of String)
 
-    ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff.</summary>
-    Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True)
+    ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff, then strMore.</summary>
+    Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True, Optional ByVal strMore As String = "")
         Dim objCommDB As New clsCommDB With {.mstrPATH = gstrAppDir}
         Assert.True(objCommDB.pfc共通開始())
         Assert.True(objCommDB.pfcDBOpen())
         Dim strSQL As String = File.ReadAllText(gstrAppDir & "/MT1054.sql")
         If blnTestData Then strSQL &= File.ReadAllText(gstrAppDir & "/data.sql")
+        strSQL &= strMore
         Using cmd As New OracleCommand(strSQL, objCommDB.mcnnMate)
             cmd.ExecuteNonQuery()
         End Using
@@ -65,7 +65,6 @@ Public Module TestHost
     Public Sub RunProgram(ByVal act As Action(Of Frm顧客範囲), Optional ByVal onLoad As Action = Nothing)
         Dim objError As Exception = Nothing
         gMessages.Clear()
-        gFormAnswers.Clear()
         Dim thrUI As New Thread(
             Sub()
                 Try
@@ -88,13 +87,19 @@ Public Module TestHost
                     tmrDialog.Start()
                     Application.Run(frmShell)
                     tmrDialog.Stop()
+                    ' Mono's finalizer of an undisposed dialog lays out its owner: let it run while
+                    ' the owner (the range screen) and its font are still alive.
+                    GC.Collect() : GC.WaitForPendingFinalizers()
+                    GC.KeepAlive(frm)
                 Catch ex As Exception
                     If objError Is Nothing Then objError = ex
                 End Try
             End Sub)
         thrUI.SetApartmentState(ApartmentState.STA)
         thrUI.Start()
-        Assert.True(thrUI.Join(120000), "the program did not end")
+        Dim blnEnded As Boolean = thrUI.Join(120000)
+        gFormAnswers.Clear() : gFileAnswers.Clear() : gInputAnswers.Clear()
+        Assert.True(blnEnded, "the program did not end")
         If objError IsNot Nothing Then Throw New Exception("in the program: " & objError.Message, objError)
     End Sub
 
@@ -113,9 +118,7 @@ Public Module TestHost
         Application.DoEvents()
     End Sub
 
-    ''' <summary>
-    ''' Answers an open message box (OK), input box (gInputAnswers) or file dialog (gFileAnswers).
-    ''' </summary>
+    ''' <summary>Answers an open message box (OK), input box (gInputAnswers), file dialog (gFileAnswers) or other form (gFormAnswers).</summary>
     Private Sub subDialog_Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             Select Case frm.GetType.Name
@@ -137,9 +140,11 @@ Public Module TestHost
                         CType(fldFD("openSaveButton"), Button).PerformClick()
                     End If
                 Case Else
-                    For Each fncAnswer In gFormAnswers.ToList
-                        If frm.Visible AndAlso fncAnswer(frm) Then gFormAnswers.Remove(fncAnswer)
-                    Next
+                    Dim act As Action(Of Form) = Nothing
+                    If frm.Visible AndAlso gFormAnswers.TryGetValue(frm.GetType.Name, act) Then
+                        act(frm)
+                        frm.Close()
+                    End If
             End Select
         Next
     End Sub
