@@ -39,13 +39,12 @@ End Class
 
 ''' <summary>Job 7: F9 ＤＭ発行, one postcard a listed customer, printed to the printer set with Shift+F5.</summary>
 Public Class DmTests
-    Private ReadOnly mstrSpool As String = Path.Combine(gstrAppDir, "spool_dm")
+    Private ReadOnly mstrSpool As String
 
     Public Sub New()
         subDB_Reset()
         subINI_Reset()
-        If Directory.Exists(mstrSpool) Then Directory.Delete(mstrSpool, True)
-        Environment.SetEnvironmentVariable("AR_SPOOL", mstrSpool)
+        mstrSpool = fncSpool_Reset("spool_dm")
     End Sub
 
     <Fact>

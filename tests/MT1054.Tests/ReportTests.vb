@@ -4,13 +4,12 @@ Imports DataDynamics.ActiveReports.Document
 
 ''' <summary>Jobs 3-5: the list shown (F5), printed (F6) and written as PDF (F7), and the report's own rules.</summary>
 Public Class ReportTests
-    Private ReadOnly mstrSpool As String = Path.Combine(gstrAppDir, "spool_test")
+    Private ReadOnly mstrSpool As String
 
     Public Sub New()
         subDB_Reset()
         subINI_Reset()
-        If Directory.Exists(mstrSpool) Then Directory.Delete(mstrSpool, True)
-        Environment.SetEnvironmentVariable("AR_SPOOL", mstrSpool)
+        mstrSpool = fncSpool_Reset("spool_test")
     End Sub
 
     ''' <summary>Every input as the user sets it: March, all stores and areas, any amount, the top strTop, sort option intSort (0: none).</summary>

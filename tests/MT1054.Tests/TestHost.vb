@@ -37,6 +37,14 @@ Public Module TestHost
         objCommDB.mcnnMate.Close()
     End Sub
 
+    ''' <summary>An empty printer spool folder strName beside the tests, named by AR_SPOOL.</summary>
+    Public Function fncSpool_Reset(ByVal strName As String) As String
+        Dim strSpool As String = Path.Combine(gstrAppDir, strName)
+        If Directory.Exists(strSpool) Then Directory.Delete(strSpool, True)
+        Environment.SetEnvironmentVariable("AR_SPOOL", strSpool)
+        Return strSpool
+    End Function
+
     ''' <summary>The shipped common settings back, and no screen-definition file.</summary>
     Public Sub subINI_Reset()
         File.Copy(gstrAppDir & "/共通設定.orig.xml", gstr共通設定, True)
