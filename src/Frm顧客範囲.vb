@@ -251,6 +251,7 @@ Public Class Frm顧客範囲
                 sub担当者変更()
             Case Else
                 RaiseEvent Frm顧客範囲_Out(intKey)
+                If Visible Then ActiveControl?.Focus()      '出力の画面が閉じた後もキーを受ける
         End Select
     End Sub
 
