@@ -24,12 +24,11 @@ Public Module TestHost
     Public gInputAnswers As New Queue(Of String)
 
     ''' <summary>Schema and shipped rows, then the tests' own customers, sales and staff, then strMore.</summary>
-    Public Sub subDB_Reset(Optional ByVal blnTestData As Boolean = True, Optional ByVal strMore As String = "")
+    Public Sub subDB_Reset(Optional ByVal strMore As String = "")
         Dim objCommDB As New clsCommDB With {.mstrPATH = gstrAppDir}
         Assert.True(objCommDB.pfc共通開始())
         Assert.True(objCommDB.pfcDBOpen())
-        Dim strSQL As String = File.ReadAllText(gstrAppDir & "/MT1054.sql")
-        If blnTestData Then strSQL &= File.ReadAllText(gstrAppDir & "/data.sql")
+        Dim strSQL As String = File.ReadAllText(gstrAppDir & "/MT1054.sql") & File.ReadAllText(gstrAppDir & "/data.sql")
         strSQL &= strMore
         Using cmd As New OracleCommand(strSQL, objCommDB.mcnnMate)
             cmd.ExecuteNonQuery()
