@@ -16,10 +16,10 @@ Public Class mFrmRptPrint
                 Me.Controls.Add(New DataDynamics.ActiveReports.Viewer With {.Dock = DockStyle.Fill, .Document = rpt.Document})
             Case 2  '即印字
                 rpt.Document.Print(gstrPrinterNm)
-                Me.Close()
+                DialogResult = DialogResult.OK      '閉じる (Load での Close は Mono のモーダルループを終わらせない)
             Case 3  'PDF
                 rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                DialogResult = DialogResult.OK
         End Select
     End Sub
 End Class
