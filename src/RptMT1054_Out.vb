@@ -644,14 +644,14 @@ Public Class RptMT1054_Out
 
         ' The second pass selects on mintIndex, not on the loop index. Only mintIndex 1 to 5 are
         ' shown, and other values leave their labels untouched.
+        Index2 = 0
         For Index = 1 To 15
 
             With gFrm顧客範囲
 
-                ' Each mintIndex reads a fixed slot: 1 reads slot 1, 2 reads slot 3, 3 reads slot
-                ' 2, 4 reads slot 5 and 5 reads slot 4. That slot must exist, which needs at least
-                ' that many flagged items in the first pass, or IndexOutOfRangeException is
-                ' raised.
+                ' Each flagged item reads the slot the first pass gave it, counted again in the
+                ' same item order.
+                If .gudt項目Data(Index).mintFlag = 1 Then Index2 = Index2 + 1
                 Select Case .gudt項目Data(Index).mintIndex
                     Case 1
 
@@ -662,17 +662,16 @@ Public Class RptMT1054_Out
                             If .gudt項目Data(Index).mintToTxtFlag = 1 Then
                                 lbl1Kara.Visible = True
                                 lbl1To.Visible = True
-                                lbl1To.Text = gudtFromToData(1).strTo
+                                lbl1To.Text = gudtFromToData(Index2).strTo
                             End If
                             lbl1.Visible = True
                             lbl1From.Visible = True
                             ' Asterisks in the item name are removed before printing.
                             lbl1.Text = Replace(.gudt項目Data(Index).mstrName, "*", "")
-                            lbl1From.Text = gudtFromToData(1).strFrom
+                            lbl1From.Text = gudtFromToData(Index2).strFrom
 
                         End If
 
-                    ' Slot 3 is read for this item.
                     Case 2
 
                         If .gudt項目Data(Index).mintFlag = 1 Then
@@ -680,16 +679,15 @@ Public Class RptMT1054_Out
                                 lbl2Kara.Visible = True
                                 lbl2To.Visible = True
 
-                                lbl2To.Text = gudtFromToData(3).strTo
+                                lbl2To.Text = gudtFromToData(Index2).strTo
                             End If
                             lbl2.Visible = True
                             lbl2From.Visible = True
                             lbl2.Text = Replace(.gudt項目Data(Index).mstrName, "*", "")
-                            lbl2From.Text = gudtFromToData(3).strFrom
+                            lbl2From.Text = gudtFromToData(Index2).strFrom
                         End If
 
 
-                    ' Slot 2 is read for this item.
                     Case 3
 
                         If .gudt項目Data(Index).mintFlag = 1 Then
@@ -697,15 +695,14 @@ Public Class RptMT1054_Out
                             If .gudt項目Data(Index).mintToTxtFlag = 1 Then
                                 lbl3Kara.Visible = True
                                 lbl3To.Visible = True
-                                lbl3To.Text = gudtFromToData(2).strTo
+                                lbl3To.Text = gudtFromToData(Index2).strTo
                             End If
                             lbl3.Visible = True
                             lbl3From.Visible = True
                             lbl3.Text = Replace(.gudt項目Data(Index).mstrName, "*", "")
-                            lbl3From.Text = gudtFromToData(2).strFrom
+                            lbl3From.Text = gudtFromToData(Index2).strFrom
                         End If
 
-                    ' Slot 5 is read for this item.
                     Case 4
 
                         If .gudt項目Data(Index).mintFlag = 1 Then
@@ -713,15 +710,14 @@ Public Class RptMT1054_Out
                             If .gudt項目Data(Index).mintToTxtFlag = 1 Then
                                 lbl4Kara.Visible = True
                                 lbl4To.Visible = True
-                                lbl4To.Text = gudtFromToData(5).strTo
+                                lbl4To.Text = gudtFromToData(Index2).strTo
                             End If
                             lbl4.Visible = True
                             lbl4From.Visible = True
                             lbl4.Text = Replace(.gudt項目Data(Index).mstrName, "*", "")
-                            lbl4From.Text = gudtFromToData(5).strFrom
+                            lbl4From.Text = gudtFromToData(Index2).strFrom
                         End If
 
-                    ' Slot 4 is read for this item.
                     Case 5
 
                         If .gudt項目Data(Index).mintFlag = 1 Then
@@ -729,12 +725,12 @@ Public Class RptMT1054_Out
                             If .gudt項目Data(Index).mintToTxtFlag = 1 Then
                                 lbl5Kara.Visible = True
                                 lbl5To.Visible = True
-                                lbl5To.Text = gudtFromToData(4).strTo
+                                lbl5To.Text = gudtFromToData(Index2).strTo
                             End If
                             lbl5.Visible = True
                             lbl5From.Visible = True
                             lbl5.Text = Replace(.gudt項目Data(Index).mstrName, "*", "")
-                            lbl5From.Text = gudtFromToData(4).strFrom
+                            lbl5From.Text = gudtFromToData(Index2).strFrom
                         End If
 
 

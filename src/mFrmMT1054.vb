@@ -994,8 +994,8 @@ Public Class mFrmMT1054
             strWork = ""
 
             strWork = strWork & dtbKyaku("KYAKU").ToString & ","
-            strWork = strWork & dtbKyaku("NM").ToString & ","
-            strWork = strWork & CStr(dtbKyaku("ADDR1")).Trim & CStr(dtbKyaku("ADDR2")).Trim & CStr(dtbKyaku("ADDR3")).Trim & ","
+            strWork = strWork & """" & Replace(dtbKyaku("NM").ToString, """", """""") & ""","
+            strWork = strWork & """" & Replace(CStr(dtbKyaku("ADDR1")).Trim & CStr(dtbKyaku("ADDR2")).Trim & CStr(dtbKyaku("ADDR3")).Trim, """", """""") & ""","
             strWork = strWork & dtbKyaku("TEL").ToString & ","
             strWork = strWork & dtbKyaku("TENPO").ToString & ","
 
@@ -1003,8 +1003,9 @@ Public Class mFrmMT1054
             strWork = strWork & dtbKyaku("KINGAKU").ToString & ","
             strWork = strWork & dtbKyaku("TYMD").ToString & ","
 
-            ' Each row ends with a comma, so eight values make nine fields. The first failed write
-            ' stops the loop and returns False.
+            ' Each row ends with a comma, so eight values make nine fields. Name and address are
+            ' quoted, so a comma in them stays in its field. The first failed write stops the loop
+            ' and returns False.
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strWork) Then          '!--- Set Item
             Else
                 With gobjCommDB
@@ -1084,8 +1085,8 @@ Public Class mFrmMT1054
             ' 1188.
             .decKingaku = CDec(dROW("URI_URKEI")) + CDec(dROW("URI_OTAX")) + CDec(dROW("URI_ITAX")) + (CDec(dROW("URI_H_URKEI")) + CDec(dROW("URI_H_OTAX")) + CDec(dROW("URI_H_ITAX")))
             '顧客データテーブル更新(内部処理)
-            If gblnItemTenpo = True Then
-                '個別店舗を集計する場合
+            If gblnItemTenpo = True Or gblnAllTenpo = True Then
+                '個別店舗・店舗合計を集計する場合
 
                 'primary key設定
                 primaryKey(0) = .lngKyaku
@@ -1364,9 +1365,9 @@ Public Class mFrmMT1054
             If .mblnChk_Cancel = False Then
                 Select Case e
                     Case C_ランクF             'お誕生月（from）
-                        ' The birth month must be 1 to 12. Otherwise focus returns to the box.
-                        ' CInt throws on non-numeric text.
-                        If CInt(.txtランクFrom.Text) >= 1 And CInt(.txtランクFrom.Text) <= 12 Then
+                        ' The birth month must be 1 to 12. Otherwise (also empty or not numeric)
+                        ' focus returns to the box.
+                        If Val(.txtランクFrom.Text) >= 1 And Val(.txtランクFrom.Text) <= 12 Then
                         Else
                             .txtランクFrom.Focus()
                         End If
@@ -1625,18 +1626,18 @@ Public Class mFrmMT1054
             mdecRec_Cnt = 0
             Exit Sub
         End If
-        ' The top-N cut is taken here, before the sort. It counts the first N rows in the order
-        ' the customer query returned them. A row that fails the amount range still uses up one of
-        ' the N places. Example: N = 3, amounts 500, 2000, 800, range 1000 to 99999999: only the
-        ' 2000 row is kept.
+        ' The top-N cut counts the first N rows in the chosen sort order. A row that fails the
+        ' amount range still uses up one of the N places. Example: N = 3, amounts 500, 2000, 800,
+        ' range 1000 to 99999999: only the 2000 row is kept.
         intFromRank -= 1
         ReDim primaryKey(2)
+        gdtbMain.DefaultView.Sort = strSORT
         '顧客数分処理
         For intI = 0 To intFromRank
             If (gdtbMain.Rows.Count - 1) < intI Then
                 Exit For
             End If
-            rowData = gdtbMain.Rows(intI)
+            rowData = gdtbMain.DefaultView(intI).Row
 
             '印刷抽出
             If CDec(rowData.Item("KINGAKU")) >= CDec(gFrm顧客範囲.txt金額From.Text) And CDec(rowData.Item("KINGAKU")) <= CDec(gFrm顧客範囲.txt金額To.Text) Then

@@ -3,6 +3,7 @@ Public Class ListTests
     Private ReadOnly mstrDir As String = Path.Combine(Path.GetTempPath(), "mt1054_list")
     Private ReadOnly mstrCSV As String = Path.Combine(mstrDir, "list.csv")
     Private ReadOnly mstrMsgs As New List(Of String)
+    Private mblnItemTenpo As Boolean = True
 
     Public Sub New()
         subDB_Reset()
@@ -22,7 +23,7 @@ Public Class ListTests
                        frm.txt金額From.Text = Split(strKingaku, "-")(0) : frm.txt金額To.Text = Split(strKingaku, "-")(1)
                        frm.txtランクFrom.Text = strTuki
                        frm.txt順位From.Text = strJuni
-                       frm.chk1_1.Checked = True
+                       frm.chk1_1.Checked = mblnItemTenpo
                        Dim rbn() As RadioButton = {frm.rbn1_1, frm.rbn1_2, frm.rbn1_3, frm.rbn1_4, frm.rbn1_5}
                        For intI As Integer = 0 To 4
                            rbn(intI).Checked = (intI + 1 = intSort)
@@ -42,11 +43,11 @@ Public Class ListTests
 
         Assert.Equal({"ＣＳＶファイルを書き出しました。"}, mstrMsgs)
         Assert.Equal({"お誕生日リスト(MT1054)", "得意先番号,得意先名称,住所,電話番号,店舗,地区,売上金額,生年月日",
-                      "1001,山田　太郎,東京都千代田区千代田１－１,03-1111-1111,1,中央地区,3780,19800315,",
-                      "1002,佐藤　花子,東京都渋谷区渋谷２－２ハイツ２０２,03-2222-2222,1,北地区,20520,19750302,",
-                      "1003,鈴木　一郎,東京都新宿区新宿３－３,03-3333-3333,2,中央地区,8640,19900328,",
-                      "1004,高橋　次郎,東京都豊島区池袋４－４,03-4444-4444,3,南地区,540000,19850310,",
-                      "1006,伊藤　四郎,東京都立川市曙町６－６,042-666-6666,1,東地区,108,19700303,"},
+                      "1001,""山田　太郎"",""東京都千代田区千代田１－１"",03-1111-1111,1,中央地区,3780,19800315,",
+                      "1002,""佐藤　花子"",""東京都渋谷区渋谷２－２ハイツ２０２"",03-2222-2222,1,北地区,20520,19750302,",
+                      "1003,""鈴木　一郎"",""東京都新宿区新宿３－３"",03-3333-3333,2,中央地区,8640,19900328,",
+                      "1004,""高橋　次郎"",""東京都豊島区池袋４－４"",03-4444-4444,3,南地区,540000,19850310,",
+                      "1006,""伊藤　四郎"",""東京都立川市曙町６－６"",042-666-6666,1,東地区,108,19700303,"},
                      File.ReadAllLines(mstrCSV, Shift_JIS))
     End Sub
 
@@ -64,11 +65,18 @@ Public Class ListTests
     End Sub
 
     <Theory>
-    <InlineData("10", "5000-99999999", "1002:20520 1003:8640 1004:540000")>
-    <InlineData("10", "0-5000", "1001:3780 1006:108")>
-    <InlineData("3", "5000-99999999", "1002:20520 1003:8640")>
-    Public Sub Cut_TopNBeforeTheSortThenAmountRange(ByVal strJuni As String, ByVal strKingaku As String, ByVal strExpected As String)
-        Assert.Equal(strExpected, fncF8("0-99999", "0-99999", "3", strJuni, strKingaku, 2))
+    <InlineData("10", "5000-99999999", 2, "1002:20520 1003:8640 1004:540000")>
+    <InlineData("10", "0-5000", 2, "1001:3780 1006:108")>
+    <InlineData("3", "5000-99999999", 2, "1002:20520 1003:8640")>
+    <InlineData("3", "0-99999999", 5, "1004:540000 1002:20520 1003:8640")>
+    Public Sub Cut_TopNInTheChosenOrderThenAmountRange(ByVal strJuni As String, ByVal strKingaku As String, ByVal intSort As Integer, ByVal strExpected As String)
+        Assert.Equal(strExpected, fncF8("0-99999", "0-99999", "3", strJuni, strKingaku, intSort))
+    End Sub
+
+    <Fact>
+    Public Sub StoreTotalAlone_SumsTheSalesToo()
+        mblnItemTenpo = False
+        Assert.Equal("1001:3780 1002:20520 1003:8640 1004:540000 1006:108", fncF8("0-99999", "0-99999", "3", "10", "0-99999999", 2))
     End Sub
 
     <Fact>

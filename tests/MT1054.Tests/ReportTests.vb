@@ -1,4 +1,5 @@
 Imports System.Drawing
+Imports System.Text.RegularExpressions
 Imports DataDynamics.ActiveReports
 Imports DataDynamics.ActiveReports.Document
 
@@ -109,6 +110,20 @@ Public Class ReportTests
                    End Sub, Sub() gintIni処理店舗 = 2)
 
         Assert.Equal({"店舗コード:", "0", "誕生月 :", "3", "地区 :", "0", "から", "99999"}, fncLine(lstPages(0), "店舗コード:").Take(8))
+    End Sub
+
+    <Fact>
+    Public Sub Conditions_EachShownItemShowsItsOwnRange_WhenAreaAndAmountAreOff()
+        RunProgram(Sub(frm) Return)
+        File.WriteAllText(gstr画面定義, Regex.Replace(File.ReadAllText(gstr画面定義, Shift_JIS), "(<Xml(地区|金額)>Dummy,[^,]*,)0001", "${1}0000"), Shift_JIS)
+        Dim lstPages As List(Of Page) = Nothing
+        RunProgram(Sub(frm)
+                       subInputs(frm, 2)
+                       lstPages = fncPreview(frm)
+                   End Sub)
+
+        Assert.Equal({"店舗コード:", "0", "から", "99999", "誕生月 :", "3"}, fncLine(lstPages(0), "店舗コード:"))
+        Assert.Equal({"上位何名 :", "10"}, fncLine(lstPages(0), "上位何名 :"))
     End Sub
 
     <Fact>
