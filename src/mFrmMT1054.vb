@@ -134,9 +134,8 @@ Public Class mFrmMT1054
     Private Const C_基本 As Integer = 0
     Private Const C_バラ As Integer = 1
     ''' <summary>
-    ''' The From/To constants hold field positions as well as From/To slots. The same values are
-    ''' reused as message numbers and parameter indexes elsewhere, so changing one moves all of
-    ''' those.
+    ''' The From/To constants are the Tag numbers of the range form's From and To boxes: item n has
+    ''' From 2n - 1 and To 2n.
     ''' </summary>
     Private Const C_店舗F As Integer = 1
     Private Const C_年月F As Integer = 3
@@ -409,7 +408,7 @@ Public Class mFrmMT1054
             .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
             ' Copies the enabled flags of slots 1 to 24, which covers every key number used here,
             ' up to 17.
-            For intI = 1 To C_ランクT
+            For intI = 1 To 24
                 .Fkey(intI) = .CntFP.mcntFPintF_FUNC(intI)
             Next
             .CntFP.cntsubFP_Disp(1)
@@ -708,23 +707,22 @@ Public Class mFrmMT1054
             .mstrHeaderNm16 = strData(16)
             .mstrHeaderNm17 = strData(17)
 
-            ' From field 18 on, the named constants are used only as numeric positions: C_年齢T = 18
-            ' through C_金額T = 30. Every split string must therefore have at least 31 fields, or
-            ' this throws IndexOutOfRangeException.
-            .mstrHeaderNm18 = strData(C_年齢T)
-            .mstrHeaderNm19 = strData(C_生年月日F)
-            .mstrHeaderNm20 = strData(C_生年月日T)
-            .mstrHeaderNm21 = strData(C_地区F)
-            .mstrHeaderNm22 = strData(C_地区T)
+            ' Every split string must have at least 31 fields, or this throws
+            ' IndexOutOfRangeException.
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
 
-            .mstrHeaderNm23 = strData(C_ランクF)
-            .mstrHeaderNm24 = strData(C_ランクT)
-            .mstrHeaderNm25 = strData(C_郵便F)
-            .mstrHeaderNm26 = strData(C_郵便T)
-            .mstrHeaderNm27 = strData(C_順位F)
-            .mstrHeaderNm28 = strData(C_順位T)
-            .mstrHeaderNm29 = strData(C_金額F)
-            .mstrHeaderNm30 = strData(C_金額T)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
         End With
     End Sub
 
@@ -756,25 +754,24 @@ Public Class mFrmMT1054
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            ' Same positional use of the constants as in the header routine. Each of the six
-            ' options takes four fields (flag, X, Y, text), at fields 7 to 10, 11 to 14 and so on
-            ' up to 27 to 30.
-            .mstrchkNm3 = strData(C_年齢T)
+            ' Each of the six options takes four fields (flag, X, Y, text), at fields 7 to 10, 11
+            ' to 14 and so on up to 27 to 30.
+            .mstrchkNm3 = strData(18)
 
-            .mblnchkNm4Flag = CBool(strData(C_生年月日F))
-            .mintchkNm4_X = CInt(strData(C_生年月日T))
-            .mintchkNm4_Y = CInt(strData(C_地区F))
-            .mstrchkNm4 = strData(C_地区T)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
 
-            .mblnchkNm5Flag = CBool(strData(C_ランクF))
-            .mintchkNm5_X = CInt(strData(C_ランクT))
-            .mintchkNm5_Y = CInt(strData(C_郵便F))
-            .mstrchkNm5 = strData(C_郵便T)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
 
-            .mblnchkNm6Flag = CBool(strData(C_順位F))
-            .mintchkNm6_X = CInt(strData(C_順位T))
-            .mintchkNm6_Y = CInt(strData(C_金額F))
-            .mstrchkNm6 = strData(C_金額T)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
         End With
     End Sub
@@ -802,22 +799,22 @@ Public Class mFrmMT1054
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            .mstrchkNm3 = strData(C_年齢T)
+            .mstrchkNm3 = strData(18)
 
-            .mblnchkNm4Flag = CBool(strData(C_生年月日F))
-            .mintchkNm4_X = CInt(strData(C_生年月日T))
-            .mintchkNm4_Y = CInt(strData(C_地区F))
-            .mstrchkNm4 = strData(C_地区T)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
 
-            .mblnchkNm5Flag = CBool(strData(C_ランクF))
-            .mintchkNm5_X = CInt(strData(C_ランクT))
-            .mintchkNm5_Y = CInt(strData(C_郵便F))
-            .mstrchkNm5 = strData(C_郵便T)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
 
-            .mblnchkNm6Flag = CBool(strData(C_順位F))
-            .mintchkNm6_X = CInt(strData(C_順位T))
-            .mintchkNm6_Y = CInt(strData(C_金額F))
-            .mstrchkNm6 = strData(C_金額T)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
         End With
     End Sub
@@ -840,9 +837,8 @@ Public Class mFrmMT1054
             .mintNnsMaxByte = CInt(strData(15))
             .mintCopyFlag = CInt(strData(16))
             .mstrMemo1 = strData(17)
-            ' C_年齢T is 18 here, the position of the second memo field. Field 0 of every definition
-            ' string is ignored.
-            .mstrMemo2 = strData(C_年齢T)
+            ' Field 18 is the second memo field. Field 0 of every definition string is ignored.
+            .mstrMemo2 = strData(18)
         End With
     End Sub
     Private Sub subGetSnameNM()
@@ -868,7 +864,7 @@ Public Class mFrmMT1054
         '"CSVファイル書込み共通処理"
         'ファンクションキー 不活性　⇒　活性
         With gobjCommDB
-            If .FncGET_MSG(C_郵便T, C_郵便T) Then
+            If .FncGET_MSG(26, 26) Then
                 gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
@@ -897,7 +893,7 @@ Public Class mFrmMT1054
                 If fncCSV_Write_Head() Then
                     If fncCSV_Write_Item() Then
                         With gobjCommDB
-                            If .FncGET_MSG(C_順位F, C_順位F) Then
+                            If .FncGET_MSG(27, 27) Then
                                 gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                             End If
                         End With
@@ -909,21 +905,21 @@ Public Class mFrmMT1054
                 End If
             Case 1                                                              'ファイル指定はキャンセル
                 With gobjCommDB
-                    If .FncGET_MSG(C_地区F, C_地区F) Then
+                    If .FncGET_MSG(21, 21) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
                 End With
             Case 2                                                              'ファイル指定はエラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_地区T, C_地区T) Then
+                    If .FncGET_MSG(22, 22) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
                 End With
             Case Else                                                           'ファイル指定はエラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_生年月日T, C_生年月日T) Then
+                    If .FncGET_MSG(20, 20) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
@@ -945,7 +941,7 @@ Public Class mFrmMT1054
             End If
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_生年月日T, C_生年月日T) Then
+                If .FncGET_MSG(20, 20) Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -964,7 +960,7 @@ Public Class mFrmMT1054
             fncCSV_Write_Title = True
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_生年月日T, C_生年月日T) Then
+                If .FncGET_MSG(20, 20) Then
                     MsgBox(.mstrMsg_1)
                 End If
             End With
@@ -1009,7 +1005,7 @@ Public Class mFrmMT1054
             If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strWork) Then          '!--- Set Item
             Else
                 With gobjCommDB
-                    If .FncGET_MSG(C_生年月日T, C_生年月日T) Then
+                    If .FncGET_MSG(20, 20) Then
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
@@ -1172,7 +1168,7 @@ Public Class mFrmMT1054
                         sub顧客実行処理()
                         If mdecRec_Cnt > 0 Then
                             With gobjCommDB
-                                If .FncGET_MSG(C_順位T, C_順位T) Then
+                                If .FncGET_MSG(28, 28) Then
                                     gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -1336,9 +1332,9 @@ Public Class mFrmMT1054
                 If CLng(gFrm顧客範囲.txt地区From.Text) = 0 And CLng(gFrm顧客範囲.txt地区To.Text) >= 99999 Then
 
                 Else
-                    .gPara基本(C_生年月日T).blnWhereFlag = True
-                    .gPara基本(C_生年月日T).lngFrom = CLng(gFrm顧客範囲.txt地区From.Text)
-                    .gPara基本(C_生年月日T).lngTo = CLng(gFrm顧客範囲.txt地区To.Text)
+                    .gPara基本(20).blnWhereFlag = True
+                    .gPara基本(20).lngFrom = CLng(gFrm顧客範囲.txt地区From.Text)
+                    .gPara基本(20).lngTo = CLng(gFrm顧客範囲.txt地区To.Text)
                 End If
             End If
 
@@ -1473,28 +1469,28 @@ Public Class mFrmMT1054
         Select Case intStatus
             Case 0                                                              'ファイル指定ＯＫ
                 With gobjCommDB
-                    If .FncGET_MSG(C_金額F, C_金額F) Then
+                    If .FncGET_MSG(29, 29) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
                 gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
             Case 1                                                              'ファイル指定はキャンセル
                 With gobjCommDB
-                    If .FncGET_MSG(C_地区F, C_地区F) Then
+                    If .FncGET_MSG(21, 21) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
                 End With
             Case 2                                                              'ファイル指定はエラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_ランクF, C_ランクF) Then
+                    If .FncGET_MSG(23, 23) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
                 End With
             Case Else                                                           'ファイル指定はエラー
                 With gobjCommDB
-                    If .FncGET_MSG(C_生年月日T, C_生年月日T) Then
+                    If .FncGET_MSG(20, 20) Then
                         gFrm顧客範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrm顧客範囲.CntFP.cntsubFP_Disp(5)
