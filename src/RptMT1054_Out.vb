@@ -375,13 +375,9 @@ Public Class RptMT1054_Out
     ''' Returns one row of gdtbMain per call, in table order. Setting EOF = True stops the detail
     ''' loop.
     ''' </summary>
-    Private Sub RptMT1054_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT1054_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         '○データテーブルより項目数分、順にデータを取り込んでいく
-
-        Dim lngMax As Integer = gdtbMain.Columns.Count
-
-        Dim Index As Integer = 0
 
         ' Stops once every row counted at construction has been read. An empty table sets EOF on
         ' the first call, so no detail rows are printed.

@@ -843,7 +843,6 @@ Public Class mFrmMT1054
     End Sub
     Private Sub subGetSnameNM()
         Dim pKeys(1) As DataColumn
-        Dim strKEY As String = ""
         'データテーブルのスキーマ定義
         pKeys(0) = gdtbSname.Columns.Add("MAIN", GetType(Integer))                     'MAIN
         pKeys(1) = gdtbSname.Columns.Add("SUB", GetType(Long))                      'SUB
@@ -883,7 +882,6 @@ Public Class mFrmMT1054
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         Call gobjCommDB.pfcCSV_Write_Main()
 
-        Dim strFILE_NAME As String = gobjCommDB.mstrCSV_Write_File_Name            'Set CSV File Name
         Dim intStatus As Integer = gobjCommDB.mintCSV_Write_Status                 'Set Status
 
         ' Status from the file dialog: 0 file chosen, 1 cancelled, 2 and any other value are
@@ -970,9 +968,7 @@ Public Class mFrmMT1054
     Private Function fncCSV_Write_Item() As Boolean
         Dim dtbKyaku As DataRow
         Dim strWork As String
-        Dim intKomokuMax As Integer
         Dim intKomokuCnt As Integer
-        intKomokuMax = gdtbMain.Columns.Count
         intKomokuCnt = 0
 
 
@@ -1246,7 +1242,6 @@ Public Class mFrmMT1054
         '顧客データテーブルから顧客ＣＤを取得
         intKensuu = gdtbMain.Rows.Count
         Dim intI As Integer          'Loopカウント
-        Dim intJ As Integer
         Dim rowFind As DataRow   '検索結果
 
         intI = 0
@@ -1260,7 +1255,6 @@ Public Class mFrmMT1054
             ' ReDim gives an upper bound equal to the count, one spare slot. mintKyaku_Max tells
             ' the printer how many are valid.
             ReDim .mlngKyaku(intKensuu)     '顧客
-            intJ = 0
             For intI = 0 To intKensuu - 1
                 rowFind = gdtbMain.Rows(intI)
                 .mlngKyaku(intI) = CLng(rowFind("KYAKU"))
@@ -1461,7 +1455,6 @@ Public Class mFrmMT1054
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         Call gobjCommDB.pfcCSV_Write_Main()
 
-        Dim strFILE_NAME As String = gobjCommDB.mstrCSV_Write_File_Name            'Set CSV File Name
         Dim intStatus As Integer = gobjCommDB.mintCSV_Write_Status                 'Set Status
 
         ' Same status codes as the CSV dialog, but no file is written here. The return value
@@ -1518,7 +1511,6 @@ Public Class mFrmMT1054
             ' These flags are read by subRowData_Syori while the aggregation runs, so they must be
             ' set before ShowDialog below.
             gblnAllTenpo = gFrm顧客範囲.chk1_2.Checked
-            gdtbMain.Clear()
             gdtbMain.Clear()
             mdecRec_Cnt = 0
             '処理中顧客数を表示(顧客数、処理数）
@@ -1595,7 +1587,6 @@ Public Class mFrmMT1054
         Dim dtbData As DataTable = gdtbMain.Clone
         Dim dtbShori As DataTable
         Dim intI As Integer
-        Dim primaryKey() As Object
         Dim dvDefault As DataView
         Dim dvData As DataRowView
         Dim strSORT As String = ""
@@ -1626,7 +1617,6 @@ Public Class mFrmMT1054
         ' amount range still uses up one of the N places. Example: N = 3, amounts 500, 2000, 800,
         ' range 1000 to 99999999: only the 2000 row is kept.
         intFromRank -= 1
-        ReDim primaryKey(2)
         gdtbMain.DefaultView.Sort = strSORT
         '顧客数分処理
         For intI = 0 To intFromRank
