@@ -1,6 +1,6 @@
 Imports System.Drawing
 
-''' <summary>Job 8 (Shift+F5 設定) and job 7 (F9 ＤＭ発行).</summary>
+''' <summary>Shift+F5 設定 and F9 ＤＭ発行.</summary>
 Public Class DmSettingsTests
     Public Sub New()
         subDB_Reset()
@@ -37,7 +37,7 @@ Public Class DmSettingsTests
     End Sub
 End Class
 
-''' <summary>Job 7: F9 ＤＭ発行, one postcard a listed customer, printed to the printer set with Shift+F5.</summary>
+''' <summary>F9 ＤＭ発行, one postcard a listed customer, printed to the printer set with Shift+F5.</summary>
 Public Class DmTests
     Private ReadOnly mstrSpool As String
 

@@ -1,4 +1,4 @@
-''' <summary>Job 6 and the list under every output key: extraction, sales amounts, cut, sort, F8 ＣＳＶ.</summary>
+''' <summary>The list under every output key: extraction, sales amounts, cut, sort, F8 ＣＳＶ.</summary>
 Public Class ListTests
     Private ReadOnly mstrDir As String = Path.Combine(Path.GetTempPath(), "mt1054_list")
     Private ReadOnly mstrCSV As String = Path.Combine(mstrDir, "list.csv")

@@ -1,4 +1,4 @@
-''' <summary>The range screen (issue 3) through the shell form's handlers: jobs 1, 2, 8, 9, 10.</summary>
+''' <summary>The range screen through the shell form's handlers.</summary>
 Public Class RangeScreenTests
     Private Const C_MSG入力エラー As String = "入力エラーがあります。入力内容を確認してください。"
 

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports DataDynamics.ActiveReports
 Imports DataDynamics.ActiveReports.Document
 
-''' <summary>Jobs 3-5: the list shown (F5), printed (F6) and written as PDF (F7), and the report's own rules.</summary>
+''' <summary>The list shown (F5), printed (F6) and written as PDF (F7), and the report's own rules.</summary>
 Public Class ReportTests
     Private ReadOnly mstrSpool As String
 

@@ -1,6 +1,6 @@
 Imports System.Xml.Serialization
 
-''' <summary>Job 1: the start (settings, database, screen definition, system row, names).</summary>
+''' <summary>The start (settings, database, screen definition, system row, names).</summary>
 Public Class StartTests
     Public Sub New()
         subDB_Reset()
