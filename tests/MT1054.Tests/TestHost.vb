@@ -94,8 +94,10 @@ Public Module TestHost
                     tmrDialog.Start()
                     Application.Run(frmShell)
                     tmrDialog.Stop()
-                    ' Mono's finalizer of an undisposed dialog lays out its owner: let it run while
-                    ' the owner (the range screen) and its font are still alive.
+                    ' Mono's finalizer of an undisposed dialog lays out its owner: dispose the dialogs
+                    ' the range screen still owns, and let the others' finalizers run, while the
+                    ' owner and its font are still alive.
+                    For Each frmOwned As Form In frm.OwnedForms : frmOwned.Dispose() : Next
                     GC.Collect() : GC.WaitForPendingFinalizers()
                     GC.KeepAlive(frm)
                 Catch ex As Exception
